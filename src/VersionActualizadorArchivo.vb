@@ -1,0 +1,51 @@
+Imports System.ComponentModel.DataAnnotations
+Imports Castle.ActiveRecord
+Imports Castle.ActiveRecord.Framework
+Imports NHibernate.Linq
+
+''' <summary>
+''' Has no RStatus filter, so all rows are returned.
+''' </summary>
+<ActiveRecord("versionactualizadorarchivo")>
+Public Class VersionActualizadorArchivo
+    Inherits BackupStudioAR
+    Implements ICloneable
+
+#Region "Atributos"
+    ''' <summary>
+    ''' The owning VersionActualizador is referenced by its ID value only, with no mapped relation.
+    ''' </summary>
+    <Display(Order:=-1)>
+    <[Property]>
+    Public Property IDVersionActualizador As Integer
+    <[Property]>
+    Public Property Nombre As String
+    <[Property]>
+    Public Property Checksum As String
+#End Region
+
+    Public Shared Function BuscarTodosLinq() As NhQueryable(Of VersionActualizadorArchivo)
+        Dim x As NhQueryable(Of VersionActualizadorArchivo) = ActiveRecordLinq.AsQueryable(Of VersionActualizadorArchivo)()
+        Return x
+    End Function
+
+    Public Function Clone() As Object Implements ICloneable.Clone
+        Dim out As New VersionActualizadorArchivo
+        Clonar(out)
+        Return out
+    End Function
+
+    ''' <summary>
+    ''' Copies ID as well, so out keeps this record's identity.
+    ''' </summary>
+    Public Sub Clonar(out As VersionActualizadorArchivo)
+        out.ID = ID
+        out.FHCreacion = FHCreacion
+        out.FHModificacion = FHModificacion
+        out.RStatus = RStatus
+        out.IDVersionActualizador = IDVersionActualizador
+        out.Nombre = Nombre
+        out.Checksum = Checksum
+    End Sub
+
+End Class

@@ -1,0 +1,40 @@
+Imports Castle.ActiveRecord
+Imports Castle.ActiveRecord.Framework
+Imports NHibernate.Linq
+
+''' <summary>
+''' Has no Where filter, so queries return rows of every RStatus.
+''' </summary>
+<ActiveRecord("versionbackupstudio")>
+Public Class VersionBackupStudio
+    Inherits BackupStudioAR
+    Implements ICloneable
+
+#Region "ATRIBUTOS"
+    <[Property]>
+    Public Property Nombre As String
+#End Region
+
+    Public Shared Function BuscarTodosLinq() As NhQueryable(Of VersionBackupStudio)
+        Dim x As NhQueryable(Of VersionBackupStudio) = ActiveRecordLinq.AsQueryable(Of VersionBackupStudio)()
+        Return x
+    End Function
+
+    Public Function Clone() As Object Implements ICloneable.Clone
+        Dim out As New VersionBackupStudio
+        Clonar(out)
+        Return out
+    End Function
+
+    ''' <summary>
+    ''' Copies ID too, so out ends with this record's identity rather than a new one.
+    ''' </summary>
+    Public Sub Clonar(out As VersionBackupStudio)
+        out.ID = ID
+        out.FHCreacion = FHCreacion
+        out.FHModificacion = FHModificacion
+        out.RStatus = RStatus
+        out.Nombre = Nombre
+    End Sub
+
+End Class
