@@ -75,6 +75,7 @@ Public Class UnidadControl
         out.RStatus = RStatus
 
         out.IDUnidadControl = IDUnidadControl
+        out.IDClientePrograma = IDClientePrograma
         out.Direccion = Direccion
         out.IDUltimoHistoricoCompleto = IDUltimoHistoricoCompleto
         ' When the target already holds a history object, it is overwritten in place; otherwise a

@@ -1,0 +1,3 @@
+Public Class Backup
+
+End Class
