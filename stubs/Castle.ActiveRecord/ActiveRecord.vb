@@ -116,11 +116,20 @@ Namespace Castle.ActiveRecord.Framework
     Public NotInheritable Class ActiveRecordLinq
 
         ''' <summary>
+        ''' Holds each query's session for as long as the query lives, since NHibernate's query
+        ''' provider refers to its session only weakly.
+        ''' </summary>
+        Private Shared ReadOnly Sesiones As New Runtime.CompilerServices.ConditionalWeakTable(Of IQueryProvider, ISession)
+
+        ''' <summary>
         ''' A query of T whose LINQ NHibernate runs as SQL, in a session of its own, so that each
         ''' query loads its records anew.
         ''' </summary>
         Public Shared Function AsQueryable(Of T)() As NhQueryable(Of T)
-            Return ActiveRecordStarter.Fabrica.OpenSession().Query(Of T)()
+            Dim sesion As ISession = ActiveRecordStarter.Fabrica.OpenSession()
+            Dim consulta As NhQueryable(Of T) = sesion.Query(Of T)()
+            Sesiones.Add(consulta.Provider, sesion)
+            Return consulta
         End Function
 
     End Class
