@@ -42,68 +42,48 @@ Public Class ClonarTests
     End Sub
 
     ''' <summary>
-    ''' A parent is cloned into a target that has none, copied into the target's own when it has
-    ''' one, and cleared when the source has none.
+    ''' A nested record is cloned into a target that has none, copied into the target's own when it
+    ''' has one, and cleared when the source has none; Archivos, where a class has them, come as new
+    ''' copies.
     ''' </summary>
     <Theory>
     <InlineData(GetType(RegistroLog), NameOf(RegistroLog.Cliente))>
     <InlineData(GetType(ClientePrograma), NameOf(ClientePrograma.UltimoHistoricoCompleto))>
     <InlineData(GetType(UnidadControl), NameOf(UnidadControl.UltimoHistoricoCompleto))>
-    Public Sub ClonarCopiaElPadreAnidado(tipo As Type, nombre As String)
-        Dim padre = tipo.GetProperty(nombre)
-        Dim original = Activator.CreateInstance(tipo)
-        padre.SetValue(original, Activator.CreateInstance(padre.PropertyType))
-        padre.GetValue(original).ID = 9
-
-        Dim copia = DirectCast(original, ICloneable).Clone()
-        Assert.NotSame(padre.GetValue(original), padre.GetValue(copia))
-        Assert.Equal(9, padre.GetValue(copia).ID)
-
-        Dim propio = Activator.CreateInstance(padre.PropertyType)
-        Dim destino = Activator.CreateInstance(tipo)
-        padre.SetValue(destino, propio)
-        original.Clonar(destino)
-        Assert.Same(propio, padre.GetValue(destino))
-        Assert.Equal(9, propio.ID)
-
-        padre.SetValue(original, Nothing)
-        original.Clonar(destino)
-        Assert.Null(padre.GetValue(destino))
-    End Sub
-
-    <Theory>
     <InlineData(GetType(PaqueteDescargaConDatosAdicionales), NameOf(PaqueteDescargaConDatosAdicionales.PaqueteDescarga))>
     <InlineData(GetType(VersionHorizonConDatosAdicionales), NameOf(VersionHorizonConDatosAdicionales.Version))>
     <InlineData(GetType(VersionActualizadorConDatosAdicionales), NameOf(VersionActualizadorConDatosAdicionales.Version))>
     <InlineData(GetType(VersionBackupStudioConDatosAdicionales), NameOf(VersionBackupStudioConDatosAdicionales.Version))>
-    Public Sub ConDatosAdicionalesCopiaSuRegistroYArchivosNuevos(tipo As Type, nombre As String)
-        Dim registro = tipo.GetProperty(nombre)
+    Public Sub ClonarCopiaElRegistroAnidado(tipo As Type, nombre As String)
+        Dim anidado = tipo.GetProperty(nombre)
+        Dim conArchivos = tipo.GetProperty("Archivos") IsNot Nothing
         Dim original = Activator.CreateInstance(tipo)
-        registro.SetValue(original, Activator.CreateInstance(registro.PropertyType))
-        registro.GetValue(original).ID = 4
+        anidado.SetValue(original, Activator.CreateInstance(anidado.PropertyType))
+        anidado.GetValue(original).ID = 9
         Dim archivo As New Archivo With {.ID = 5, .Nombre = "a.zip", .Checksum = "c"}
-        original.Archivos = New List(Of Archivo) From {archivo}
+        If conArchivos Then original.Archivos = New List(Of Archivo) From {archivo}
 
         Dim copia = original.Clone()
-        Assert.NotSame(registro.GetValue(original), registro.GetValue(copia))
-        Assert.Equal(4, registro.GetValue(copia).ID)
-        Assert.NotSame(original.Archivos, copia.Archivos)
-        Dim archivoCopia As Archivo = Assert.Single(copia.Archivos)
-        Assert.NotSame(archivo, archivoCopia)
-        Assert.Equal({5, "a.zip", "c"}, New Object() {archivoCopia.ID, archivoCopia.Nombre, archivoCopia.Checksum})
+        Assert.NotSame(anidado.GetValue(original), anidado.GetValue(copia))
+        Assert.Equal(9, anidado.GetValue(copia).ID)
+        If conArchivos Then
+            Dim archivoCopia As Archivo = Assert.Single(copia.Archivos)
+            Assert.NotSame(archivo, archivoCopia)
+            Assert.Equal({5, "a.zip", "c"}, New Object() {archivoCopia.ID, archivoCopia.Nombre, archivoCopia.Checksum})
+        End If
 
-        Dim propio = Activator.CreateInstance(registro.PropertyType)
+        Dim propio = Activator.CreateInstance(anidado.PropertyType)
         Dim destino = Activator.CreateInstance(tipo)
-        registro.SetValue(destino, propio)
+        anidado.SetValue(destino, propio)
         original.Clonar(destino)
-        Assert.Same(propio, registro.GetValue(destino))
-        Assert.Equal(4, propio.ID)
+        Assert.Same(propio, anidado.GetValue(destino))
+        Assert.Equal(9, propio.ID)
 
-        original.Archivos = Nothing
-        registro.SetValue(original, Nothing)
+        anidado.SetValue(original, Nothing)
+        If conArchivos Then original.Archivos = Nothing
         original.Clonar(destino)
-        Assert.Null(destino.Archivos)
-        Assert.Null(registro.GetValue(destino))
+        Assert.Null(anidado.GetValue(destino))
+        If conArchivos Then Assert.Null(destino.Archivos)
     End Sub
 
 End Class
