@@ -93,7 +93,7 @@ Namespace Castle.ActiveRecord
             Dim columnas = From p In tipo.GetProperties()
                            Let a = p.GetCustomAttribute(Of PropertyAttribute)()
                            Where a IsNot Nothing AndAlso p IsNot clave
-                           Select New XElement(If(TypeOf a Is BelongsToAttribute, GetXmlNamespace() + "many-to-one", GetXmlNamespace() + "property"),
+                           Select New XElement(GetXmlNamespace() + If(TypeOf a Is BelongsToAttribute, "many-to-one", "property"),
                                                New XAttribute("name", p.Name), New XAttribute("column", If(a.Column, p.Name)),
                                                New XAttribute("insert", a.Insert.ToString().ToLower()), New XAttribute("update", a.Update.ToString().ToLower()))
             Return <?xml version="1.0"?>
