@@ -3,7 +3,7 @@ Imports Xunit
 Public Class LectorBaseDatosTests
 
     ''' <summary>
-    ''' A dump of 120 lines, since Leer looks at no line before the hundredth.
+    ''' A dump of over 110 lines, since Leer looks at no line before the hundredth.
     ''' </summary>
     Private Shared Function Dump(completo As Boolean) As String
         Dim lineas As New List(Of String)
