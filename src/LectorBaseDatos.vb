@@ -42,8 +42,8 @@ Public Class LectorBaseDatos
                 ' Accepts the insert with or without its leading I, and keeps checking until a
                 ' version is found.
                 If VersionCodigo Is Nothing AndAlso (linea.StartsWith("INSERT INTO `opcionessistema` VALUES (") OrElse linea.StartsWith("NSERT INTO `opcionessistema` VALUES (")) Then
-                    Dim __campos As String() = linea.Split(",")
-                    For Each campo In __campos
+                    Dim campos As String() = linea.Split(",")
+                    For Each campo In campos
                         If encontrados Then
                             If Convert.ToInt32(campo.Replace("'", "")) > 1 Then
                                 Me.IDVersionBD = Convert.ToInt32(campo.Replace("'", ""))
@@ -81,8 +81,8 @@ Public Class LectorBaseDatos
 
         ' Only the last line is checked, so a cut-off dump stays incomplete.
         If linea.Contains("Dump completed") Then
-            Dim __campos As String() = linea.Split(" ")
-            For Each campo In __campos
+            Dim campos As String() = linea.Split(" ")
+            For Each campo In campos
                 Dim dtParseado As DateTime
                 DateTime.TryParse(campo, dtParseado)
                 ' A failed TryParse leaves MinValue, which equals Nothing, so such words are

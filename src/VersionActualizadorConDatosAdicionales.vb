@@ -26,9 +26,9 @@ Public Class VersionActualizadorConDatosAdicionales
         If Archivos IsNot Nothing Then
             out.Archivos = New List(Of Archivo)
             For Each unArchivo As Archivo In Archivos
-                Dim aa As Archivo = New Archivo
-                unArchivo.Clonar(aa)
-                out.Archivos.Add(aa)
+                Dim aClon As Archivo = New Archivo
+                unArchivo.Clonar(aClon)
+                out.Archivos.Add(aClon)
             Next
         Else
             out.Archivos = Nothing
