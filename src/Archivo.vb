@@ -40,8 +40,7 @@ Public Class Archivo
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NHibernate.Linq.NhQueryable(Of Archivo)
-        Dim qr As NHibernate.Linq.NhQueryable(Of Archivo) = Framework.ActiveRecordLinq.AsQueryable(Of Archivo)()
-        Return qr
+        Return Framework.ActiveRecordLinq.AsQueryable(Of Archivo)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

@@ -39,8 +39,7 @@ Public Class CambioBD
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NhQueryable(Of CambioBD)
-        Dim x As NhQueryable(Of CambioBD) = ActiveRecordLinq.AsQueryable(Of CambioBD)()
-        Return x
+        Return ActiveRecordLinq.AsQueryable(Of CambioBD)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

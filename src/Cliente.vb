@@ -62,8 +62,7 @@ Public Class Cliente
     End Sub
 
     Public Shared Function BuscarTodosLinq() As NhQueryable(Of Cliente)
-        Dim x As NhQueryable(Of Cliente) = ActiveRecordLinq.AsQueryable(Of Cliente)()
-        Return x
+        Return ActiveRecordLinq.AsQueryable(Of Cliente)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

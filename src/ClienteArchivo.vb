@@ -38,8 +38,7 @@ Public Class ClienteArchivo
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NHibernate.Linq.NhQueryable(Of ClienteArchivo)
-        Dim qr As NHibernate.Linq.NhQueryable(Of ClienteArchivo) = Framework.ActiveRecordLinq.AsQueryable(Of ClienteArchivo)()
-        Return qr
+        Return Framework.ActiveRecordLinq.AsQueryable(Of ClienteArchivo)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

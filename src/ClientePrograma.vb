@@ -55,8 +55,7 @@ Public Class ClientePrograma
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NHibernate.Linq.NhQueryable(Of ClientePrograma)
-        Dim qr As NHibernate.Linq.NhQueryable(Of ClientePrograma) = Framework.ActiveRecordLinq.AsQueryable(Of ClientePrograma)()
-        Return qr
+        Return Framework.ActiveRecordLinq.AsQueryable(Of ClientePrograma)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

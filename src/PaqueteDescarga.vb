@@ -31,8 +31,7 @@ Public Class PaqueteDescarga
     Public Property Version As String = ""
 
     Public Shared Function BuscarTodosLinq() As NhQueryable(Of PaqueteDescarga)
-        Dim x As NhQueryable(Of PaqueteDescarga) = ActiveRecordLinq.AsQueryable(Of PaqueteDescarga)()
-        Return x
+        Return ActiveRecordLinq.AsQueryable(Of PaqueteDescarga)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

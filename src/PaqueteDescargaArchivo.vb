@@ -25,8 +25,7 @@ Public Class PaqueteDescargaArchivo
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NhQueryable(Of PaqueteDescargaArchivo)
-        Dim x As NhQueryable(Of PaqueteDescargaArchivo) = ActiveRecordLinq.AsQueryable(Of PaqueteDescargaArchivo)()
-        Return x
+        Return ActiveRecordLinq.AsQueryable(Of PaqueteDescargaArchivo)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

@@ -39,8 +39,7 @@ Public Class ParteArchivo
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NHibernate.Linq.NhQueryable(Of ParteArchivo)
-        Dim qr As NHibernate.Linq.NhQueryable(Of ParteArchivo) = Framework.ActiveRecordLinq.AsQueryable(Of ParteArchivo)()
-        Return qr
+        Return Framework.ActiveRecordLinq.AsQueryable(Of ParteArchivo)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

@@ -59,8 +59,7 @@ Public Class RegistroLog
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NHibernate.Linq.NhQueryable(Of RegistroLog)
-        Dim qr As NHibernate.Linq.NhQueryable(Of RegistroLog) = Framework.ActiveRecordLinq.AsQueryable(Of RegistroLog)()
-        Return qr
+        Return Framework.ActiveRecordLinq.AsQueryable(Of RegistroLog)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

@@ -9,8 +9,7 @@ Public Class UnidadControl
     Implements ICloneable
 
     Public Shared Function BuscarTodosLinq() As NhQueryable(Of UnidadControl)
-        Dim out As NhQueryable(Of UnidadControl) = ActiveRecordLinq.AsQueryable(Of UnidadControl)()
-        Return out
+        Return ActiveRecordLinq.AsQueryable(Of UnidadControl)()
     End Function
 
     ''' <summary>

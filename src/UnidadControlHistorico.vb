@@ -97,9 +97,7 @@ Public Class UnidadControlHistorico
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NHibernate.Linq.NhQueryable(Of UnidadControlHistorico)
-        Dim qr As NHibernate.Linq.NhQueryable(Of UnidadControlHistorico) = Framework.ActiveRecordLinq.AsQueryable(Of UnidadControlHistorico)()
-
-        Return qr
+        Return Framework.ActiveRecordLinq.AsQueryable(Of UnidadControlHistorico)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

@@ -4,8 +4,7 @@ Public Class UtilidadesPCL
         Do While VersionStr.Length < 9
             VersionStr = "0" + VersionStr
         Loop
-        Dim cuerpoVersion As String = String.Format("{0}.{1}.{2}.{3}", Convert.ToInt32(VersionStr.Substring(0, 2)).ToString, Convert.ToInt32(VersionStr.Substring(2, 2)).ToString, Convert.ToInt32(VersionStr.Substring(4, 2)).ToString, Convert.ToInt32(VersionStr.Substring(6, 3)).ToString)
-        Return cuerpoVersion
+        Return String.Format("{0}.{1}.{2}.{3}", Convert.ToInt32(VersionStr.Substring(0, 2)).ToString, Convert.ToInt32(VersionStr.Substring(2, 2)).ToString, Convert.ToInt32(VersionStr.Substring(4, 2)).ToString, Convert.ToInt32(VersionStr.Substring(6, 3)).ToString)
     End Function
 
     Public Shared Function ConvertirEnVersionCodigo(ByVal pString As String) As Integer
@@ -31,8 +30,7 @@ Public Class UtilidadesPCL
 
     Public Shared Function ObtenerODBCConnectionString(ByVal pServidor As String, ByVal pPuerto As String, ByVal pUsuario As String, ByVal pContrasenia As String, ByVal pBaseDatos As String) As String
         ' Values are placed as given, with no quoting or escaping.
-        Dim odbcConnString As String = String.Format("Server={0};Port={1};Uid={2};Pwd={3};Database={4}", pServidor, pPuerto, pUsuario, pContrasenia, pBaseDatos)
-        Return odbcConnString
+        Return String.Format("Server={0};Port={1};Uid={2};Pwd={3};Database={4}", pServidor, pPuerto, pUsuario, pContrasenia, pBaseDatos)
     End Function
 
     Public Shared Function CalcularMD5Checksum(fileName As String) As String

@@ -17,8 +17,7 @@ Public Class VersionActualizador
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NhQueryable(Of VersionActualizador)
-        Dim x As NhQueryable(Of VersionActualizador) = ActiveRecordLinq.AsQueryable(Of VersionActualizador)()
-        Return x
+        Return ActiveRecordLinq.AsQueryable(Of VersionActualizador)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

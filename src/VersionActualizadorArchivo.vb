@@ -25,8 +25,7 @@ Public Class VersionActualizadorArchivo
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NhQueryable(Of VersionActualizadorArchivo)
-        Dim x As NhQueryable(Of VersionActualizadorArchivo) = ActiveRecordLinq.AsQueryable(Of VersionActualizadorArchivo)()
-        Return x
+        Return ActiveRecordLinq.AsQueryable(Of VersionActualizadorArchivo)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

@@ -16,8 +16,7 @@ Public Class VersionBackupStudio
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NhQueryable(Of VersionBackupStudio)
-        Dim x As NhQueryable(Of VersionBackupStudio) = ActiveRecordLinq.AsQueryable(Of VersionBackupStudio)()
-        Return x
+        Return ActiveRecordLinq.AsQueryable(Of VersionBackupStudio)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

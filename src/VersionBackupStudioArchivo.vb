@@ -25,8 +25,7 @@ Public Class VersionBackupStudioArchivo
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NhQueryable(Of VersionBackupStudioArchivo)
-        Dim x As NhQueryable(Of VersionBackupStudioArchivo) = ActiveRecordLinq.AsQueryable(Of VersionBackupStudioArchivo)()
-        Return x
+        Return ActiveRecordLinq.AsQueryable(Of VersionBackupStudioArchivo)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

@@ -17,8 +17,7 @@ Public Class VersionHorizon
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NhQueryable(Of VersionHorizon)
-        Dim x As NhQueryable(Of VersionHorizon) = ActiveRecordLinq.AsQueryable(Of VersionHorizon)()
-        Return x
+        Return ActiveRecordLinq.AsQueryable(Of VersionHorizon)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

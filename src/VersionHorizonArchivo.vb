@@ -25,8 +25,7 @@ Public Class VersionHorizonArchivo
 #End Region
 
     Public Shared Function BuscarTodosLinq() As NhQueryable(Of VersionHorizonArchivo)
-        Dim x As NhQueryable(Of VersionHorizonArchivo) = ActiveRecordLinq.AsQueryable(Of VersionHorizonArchivo)()
-        Return x
+        Return ActiveRecordLinq.AsQueryable(Of VersionHorizonArchivo)()
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone

@@ -14,8 +14,7 @@ Public Class ZipHistorico
     Implements ICloneable
 
     Public Shared Function BuscarTodosLinq() As NhQueryable(Of ZipHistorico)
-        Dim out As NhQueryable(Of ZipHistorico) = ActiveRecordLinq.AsQueryable(Of ZipHistorico)()
-        Return out
+        Return ActiveRecordLinq.AsQueryable(Of ZipHistorico)()
     End Function
 
     <[Property]> Public Property Nombre As String
