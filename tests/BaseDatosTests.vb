@@ -22,8 +22,8 @@ Public Class BaseDatosTests
 
     <Fact>
     Public Sub CadaRegistroSeGuardaYSeLeeConBuscarTodosLinq()
-        Dim elCliente = Guardado(New Cliente With {.Nombre = "Cliente J5"}, Cliente.BuscarTodosLinq())
-        Assert.Equal("Cliente J5", elCliente.Nombre)
+        Dim elCliente = Guardado(New Cliente With {.Nombre = "Cliente Uno"}, Cliente.BuscarTodosLinq())
+        Assert.Equal("Cliente Uno", elCliente.Nombre)
         Assert.Equal(3306, elCliente.PuertoBD)
         Dim zip = Guardado(New ZipHistorico With {.FechaHora = #2026-01-01#, .EsCompleto = True, .TamanioKB = 7}, ZipHistorico.BuscarTodosLinq())
         Assert.True(zip.EsCompleto)
@@ -68,8 +68,8 @@ Public Class BaseDatosTests
 
     <Fact>
     Public Sub UnRegistroLeidoTraeASusPadres()
-        Dim elCliente = Guardado(New Cliente With {.Nombre = "Cliente J6"}, Cliente.BuscarTodosLinq())
-        Assert.Equal("Cliente J6", Guardado(New RegistroLog With {.IDCliente = elCliente.ID, .FechaHora = #2026-01-01#}, RegistroLog.BuscarTodosLinq()).ClienteNombre)
+        Dim elCliente = Guardado(New Cliente With {.Nombre = "Cliente Dos"}, Cliente.BuscarTodosLinq())
+        Assert.Equal("Cliente Dos", Guardado(New RegistroLog With {.IDCliente = elCliente.ID, .FechaHora = #2026-01-01#}, RegistroLog.BuscarTodosLinq()).ClienteNombre)
 
         Dim zip = Guardado(New ZipHistorico With {.FechaHora = #2026-04-05 06:07:08#}, ZipHistorico.BuscarTodosLinq())
         Dim historico = Guardado(New UnidadControlHistorico With {.IDZipHistorico = zip.ID, .FechaHoraDump = #2026-04-05 01:02:03#, .VersionCodigo = 30201045, .IDVersionBD = 17}, UnidadControlHistorico.BuscarTodosLinq())
